@@ -510,17 +510,17 @@ Module Module1
                 sResult = "An unknown error occured, if you continue to get this error please contact the Northwind Tax Office"
             Case ReturnCode.ConnectionError
                 sResult = "There was a connection error, please try again later"
-            Case ReturnCode.DatabaseError
+            Case ReturnCode.DBError
                 sResult = "There was a database error, please try again later"
             Case ReturnCode.FileError
                 sResult = "There was a problem with the file you uploaded, check the file and try again"
-            Case ReturnCode.NoSecurityHeader
+            Case ReturnCode.Missing_Security_Header
                 sResult = "There was not a security header with this transmission"
-            Case ReturnCode.NoUsernameToken
+            Case ReturnCode.Missing_Username_Token
                 sResult = "The username token was missing from the transmission"
-            Case ReturnCode.PasswordTypeMismatch
+            Case ReturnCode.Password_Type_Invalid
                 sResult = "Password types were not the same"
-            Case ReturnCode.WrongUsernamePassword
+            Case ReturnCode.Username_Password_Invalid
                 sResult = "Your username/password combination was invalid"
             Case Else
                 sResult = "An Unknown error has occurred"
