@@ -8,16 +8,16 @@ Public Class DownloadTests
         Dim data As String = NewFolder()
         Dim random As New Random(7)
         Dim served As New Dictionary(Of String, Byte())
+        Directory.CreateDirectory(Path.Combine(data, task))
         For Each name As String In {"parcels.dat", "values.dat"}
             Dim content(20000) As Byte
             random.NextBytes(content)
             served(name) = content
-            Directory.CreateDirectory(Path.Combine(data, task))
             File.WriteAllBytes(Path.Combine(data, task, name), content)
         Next
         ' The other data set holds a file of its own, which must not come along.
-        Directory.CreateDirectory(Path.Combine(data, If(task = "adhoc", "crs", "adhoc")))
-        File.WriteAllText(Path.Combine(data, If(task = "adhoc", "crs", "adhoc"), "other.txt"), "other")
+        Dim other As String = Directory.CreateDirectory(Path.Combine(data, If(task = "adhoc", "crs", "adhoc"))).FullName
+        File.WriteAllText(Path.Combine(other, "other.txt"), "other")
         Dim target As String = NewFolder()
         Dim extracted As String = NewFolder()
 
