@@ -41,11 +41,11 @@ Module Module1
                 Dim sValue As String = ""
 
                 ' Arguments without "=", including the task word at position 0, get an empty key
-                ' and match no case. Keys are lowercased and values keep their case. Split keeps
-                ' only the text between the first and second "=", so "-password=a=b" yields "a".
+                ' and match no case. Keys are lowercased and values keep their case. Split stops at
+                ' the first "=", so "-password=a=b" yields "a=b".
                 If sCmd.Contains("=") Then
                     sKey = Split(sCmd, "=")(0).ToLower
-                    sValue = Split(sCmd, "=")(1)
+                    sValue = Split(sCmd, "=", 2)(1)
                 Else
                     sKey = ""
                     sValue = ""
@@ -205,7 +205,7 @@ Module Module1
                         ' Starts at -1 before the first call; only the value the service reports
                         ' back decides whether another chunk is fetched.
                         Dim nExcessSize As Long = -1
-                        Dim msg As FileStream
+                        Dim msg As FileStream = Nothing
                         Try
                             ' The stream below opens in Append mode, so an old file at this path
                             ' must go first; otherwise the new chunks would be added after its old
@@ -219,8 +219,13 @@ Module Module1
                             While True
                                 ' Each call returns one chunk and updates nExcessSize with what
                                 ' the service still has to send. The loop stops once that is zero
-                                ' or less, after the last chunk has been written.
+                                ' or less, after the last chunk has been written, or at the first
+                                ' error code, which is printed and leaves the archive unextracted.
                                 ReturnCode = testwse.DownloadAdHoc(nExcessSize, nFileSize, nBytesRead, filebytes)
+                                If ReturnCode <> CAMA_WSE_Client.CAMA_WSE.ReturnCode.OK Then
+                                    Console.WriteLine(DecodeError(ReturnCode))
+                                    Exit While
+                                End If
                                 ' Only the first nFileSize bytes of the chunk buffer are file
                                 ' data; anything past that is not written.
                                 msg.Write(filebytes, 0, nFileSize)
@@ -240,7 +245,7 @@ Module Module1
                             filebytes = Nothing
                             msg = Nothing
 
-                            If UncompressPath.Trim.Length > 0 Then
+                            If UncompressPath.Trim.Length > 0 And ReturnCode = CAMA_WSE_Client.CAMA_WSE.ReturnCode.OK Then
 
                                 Dim unZip As New FastZip()
                                 ' Extraction reads the trimmed archive path just written and
@@ -254,6 +259,8 @@ Module Module1
                             Console.WriteLine("Error: Authentication Failed.")
                         Catch ex As Exception
                             Throw New Exception("Error in call to adhoc: " & ex.Message)
+                        Finally
+                            If msg IsNot Nothing Then msg.Close()
                         End Try
                     End If
 
@@ -285,7 +292,7 @@ Module Module1
                         Dim nFileSize As Integer
                         Dim nBytesRead As Long
                         Dim nExcessSize As Long = -1
-                        Dim msg As FileStream
+                        Dim msg As FileStream = Nothing
                         Try
                             ' Same reason as adhoc: Append mode would otherwise extend an existing
                             ' file.
@@ -297,8 +304,12 @@ Module Module1
 
                             While True
                                 ' Same chunked loop as adhoc: append each chunk and stop when
-                                ' nExcessSize is zero or less.
+                                ' nExcessSize is zero or less, or at an error code.
                                 ReturnCode = testwse.DownloadCRS(nExcessSize, nFileSize, nBytesRead, filebytes)
+                                If ReturnCode <> CAMA_WSE_Client.CAMA_WSE.ReturnCode.OK Then
+                                    Console.WriteLine(DecodeError(ReturnCode))
+                                    Exit While
+                                End If
                                 msg.Write(filebytes, 0, nFileSize)
                                 msg.Flush()
                                 If nExcessSize > 0 Then
@@ -314,7 +325,7 @@ Module Module1
                             filebytes = Nothing
                             msg = Nothing
 
-                            If UncompressPath.Trim.Length > 0 Then
+                            If UncompressPath.Trim.Length > 0 And ReturnCode = CAMA_WSE_Client.CAMA_WSE.ReturnCode.OK Then
 
                                 Dim unZip As New FastZip()
                                 unZip.ExtractZip(Path.Trim, UncompressPath, "")
@@ -325,6 +336,8 @@ Module Module1
                             Console.WriteLine("Error: Authentication Failed.")
                         Catch ex As Exception
                             Throw New Exception("Error in call to crs: " & ex.Message)
+                        Finally
+                            If msg IsNot Nothing Then msg.Close()
                         End Try
                     End If
 
@@ -382,8 +395,13 @@ Module Module1
 
                             ' The whole result comes back in one array, not in chunks. Path is
                             ' passed as typed, untrimmed, both here and to WriteAllBytes, which
-                            ' replaces any existing file.
+                            ' replaces any existing file. An error code is printed and nothing
+                            ' is written.
                             ReturnCode = testwse.RunQuery(StrXMLData, Path, filebytes)
+                            If ReturnCode <> CAMA_WSE_Client.CAMA_WSE.ReturnCode.OK Then
+                                Console.WriteLine(DecodeError(ReturnCode))
+                                Exit Select
+                            End If
                             File.WriteAllBytes(Path, filebytes)
 
                             If UncompressPath.Trim.Length > 0 Then
@@ -450,6 +468,10 @@ Module Module1
                             ' Same as query but calls RunQuerySH; the result is written whole to
                             ' Path.
                             ReturnCode = testwse.RunQuerySH(StrXMLData, Path, filebytes)
+                            If ReturnCode <> CAMA_WSE_Client.CAMA_WSE.ReturnCode.OK Then
+                                Console.WriteLine(DecodeError(ReturnCode))
+                                Exit Select
+                            End If
                             File.WriteAllBytes(Path, filebytes)
 
                             If UncompressPath.Trim.Length > 0 Then
@@ -464,6 +486,9 @@ Module Module1
                             Throw New Exception("Error in call to query: " & ex.Message)
                         End Try
                     End If
+                Case Else
+                    Console.WriteLine("Unknown task: {0}", Task)
+                    bParameterError = True
             End Select
 
         End If

@@ -21,6 +21,13 @@ Public Class PingTests
     End Sub
 
     <Fact>
+    Public Sub PasswordKeepsItsEqualsSigns()
+        Using service As New StandInService(NewFolder(), "s3=cr=et")
+            Assert.Contains("Ping was successful", service.Run("ping"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MissingDataFolderIsADatabaseError()
         Using service As New StandInService(Path.Combine(NewFolder(), "missing"))
             Dim output As String = service.Run("ping")

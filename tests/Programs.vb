@@ -40,15 +40,17 @@ Friend Module Programs
         Implements IDisposable
 
         Public ReadOnly Url As String
+        Private ReadOnly userPassword As String
         Private ReadOnly service As Process
 
-        Public Sub New(ByVal data As String)
+        Public Sub New(ByVal data As String, Optional ByVal userPassword As String = Password)
+            Me.userPassword = userPassword
             Dim probe As New TcpListener(IPAddress.Loopback, 0)
             probe.Start()
             Url = String.Format("http://localhost:{0}/CAMA_WSE/Service.asmx", CType(probe.LocalEndpoint, IPEndPoint).Port)
             probe.Stop()
             service = Start(Path.Combine("stubs", "CAMA_WSE_Service", "bin", "Debug", "net48", "CAMA_WSE_Service.exe"),
-                            {"-url=" & Url, "-user=" & User, "-password=" & Password, "-data=" & data})
+                            {"-url=" & Url, "-user=" & User, "-password=" & userPassword, "-data=" & data})
             ' It prints its first line once it listens.
             service.StandardOutput.ReadLine()
         End Sub
@@ -57,7 +59,7 @@ Friend Module Programs
         ''' Runs a client task against this service as its user.
         ''' </summary>
         Public Function Run(ByVal task As String, ParamArray args As String()) As String
-            Return RunClient({task, "-user=" & User, "-password=" & Password, "-url=" & Url}.Concat(args).ToArray())
+            Return RunClient({task, "-user=" & User, "-password=" & userPassword, "-url=" & Url}.Concat(args).ToArray())
         End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose
