@@ -224,7 +224,7 @@ Module Module1
                                 ReturnCode = testwse.DownloadAdHoc(nExcessSize, nFileSize, nBytesRead, filebytes)
                                 If ReturnCode <> CAMA_WSE_Client.CAMA_WSE.ReturnCode.OK Then
                                     Console.WriteLine(DecodeError(ReturnCode))
-                                    Exit While
+                                    Exit Select
                                 End If
                                 ' Only the first nFileSize bytes of the chunk buffer are file
                                 ' data; anything past that is not written.
@@ -245,7 +245,7 @@ Module Module1
                             filebytes = Nothing
                             msg = Nothing
 
-                            If UncompressPath.Trim.Length > 0 And ReturnCode = CAMA_WSE_Client.CAMA_WSE.ReturnCode.OK Then
+                            If UncompressPath.Trim.Length > 0 Then
 
                                 Dim unZip As New FastZip()
                                 ' Extraction reads the trimmed archive path just written and
@@ -308,7 +308,7 @@ Module Module1
                                 ReturnCode = testwse.DownloadCRS(nExcessSize, nFileSize, nBytesRead, filebytes)
                                 If ReturnCode <> CAMA_WSE_Client.CAMA_WSE.ReturnCode.OK Then
                                     Console.WriteLine(DecodeError(ReturnCode))
-                                    Exit While
+                                    Exit Select
                                 End If
                                 msg.Write(filebytes, 0, nFileSize)
                                 msg.Flush()
@@ -325,7 +325,7 @@ Module Module1
                             filebytes = Nothing
                             msg = Nothing
 
-                            If UncompressPath.Trim.Length > 0 And ReturnCode = CAMA_WSE_Client.CAMA_WSE.ReturnCode.OK Then
+                            If UncompressPath.Trim.Length > 0 Then
 
                                 Dim unZip As New FastZip()
                                 unZip.ExtractZip(Path.Trim, UncompressPath, "")
